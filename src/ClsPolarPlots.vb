@@ -572,7 +572,7 @@ Public Class ClsPolarPlots
             'draw cursor
             db = system_.PlotDataSet(Cursor_freq, Cursor_angle) + ucPolarMap.ScaleDb
             xPt = width_ * Cursor_freq / (system_.NumLogPts - 1) + 30
-            plot_.DrawLine(PenCursorPolarMap, xPt, 10.0, xPt, height_ + 10)
+            plot_.DrawLine(PenCursorPolarMap, xPt, 10.0F, xPt, height_ + 10)
             yPt = 10.0 + (db - YMax_) * YScale_
             plot_.DrawEllipse(Pens.Black, xPt - 3, yPt - 3, 6, 6)
         Catch ex As Exception

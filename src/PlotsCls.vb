@@ -409,6 +409,7 @@ Public Class PlotsCls
     End Sub
 
     Private Sub PicPlot__Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PicPlot_.Paint
+        If Modal_.modalData Is Nothing Then Exit Sub
 
         ' The Y range must be loaded before the scales and before GetValue clamps against it.
         If Log_ Then

@@ -146,6 +146,7 @@ Public Class SourceCls
     End Sub
 
     Private Sub Plot_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Plot.Paint
+        If Modal_.modalData Is Nothing Then Exit Sub
 
 
         Dim temp As Single

@@ -204,6 +204,7 @@ Public Class TimeDataCls
         End Get
         Set(ByVal Value As Single)
             BlendWidth_ = Value
+            XMLData.Param(0).value = Value
         End Set
     End Property
     Public Property SampleRate() As Integer

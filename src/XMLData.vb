@@ -118,7 +118,7 @@ Module XMLData
                 Case "measure\offset" : source_.offset = value : transfer_params = 10
                 Case "measure\transFreq" : .TransFreq = value : transfer_params = 11
                 Case "measure\LFGain" : .LFGain = value : transfer_params = 12
-                Case "scale\adjust" : .ScaleAdjust = value : transfer_params = 13
+                Case "scale\adjust" : system_.ScaleAdjust = value : transfer_params = 13
                 Case Else : transfer_params = -1
             End Select
         End With

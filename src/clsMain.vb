@@ -285,14 +285,14 @@ Public Class clsMain
         Select Case ShortFullPath
             Case "smooth\type"
                 ' Each double click moves to the next smoothing type and wraps from 5 back to 0.
-                nodedata.Text = nodetext(transfer_params(ShortFullPath, (source_.SmoothType + 1) Mod 6))
+                nodedata.Text = Me.nodetext(transfer_params(ShortFullPath, (source_.SmoothType + 1) Mod 6))
             Case "freq\points"
                 Dim tempint As Integer
                 ' Cycles the FFT size through 512, 1024, 2048 and 4096. For example, 4096 points
                 ' gives log2 = 12, then 12 - 8 = 4, 4 Mod 4 = 0 and 0 + 9 = 9, so the next size is
                 ' 512. A size of 512 gives 10, so the next size is 1024.
                 tempint = CInt(Math.Log(Measure_.NumFFTPts) / Math.Log(2) - 8) Mod 4 + 9
-                nodedata.Text = nodetext(transfer_params(ShortFullPath, CSng(2 ^ tempint)))
+                nodedata.Text = Me.nodetext(transfer_params(ShortFullPath, CSng(2 ^ tempint)))
 
             Case Else
                 NodeText = nodedata.Text
