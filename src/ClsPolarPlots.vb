@@ -705,6 +705,6 @@ Public Class ClsPolarPlots
     End Sub
 
     Private Sub pbPlot_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbPlot.Resize
-        Bounds = pbPlot.Bounds
+        Bounds = pbPlot.ClientRectangle
     End Sub
 End Class

@@ -137,7 +137,7 @@ Public Class SourceCls
         Next i
         ' Drawn after the spokes, so it covers them where they overlap. PlotRadius is set by
         ' Plot_Paint, so this must run after it.
-        e.FillEllipse(Brushes.White, 0, 0, CInt(2.0 * PlotRadius), CInt(2.0 * PlotRadius))
+        e.FillEllipse(Brushes.White, CInt(CX - PlotRadius), CInt(CY - PlotRadius), CInt(2.0 * PlotRadius), CInt(2.0 * PlotRadius))
     End Sub
 
     Private Sub Plot_LoadCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles Plot.LoadCompleted

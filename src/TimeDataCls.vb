@@ -471,7 +471,6 @@ Public Class TimeDataCls
     End Sub
 #End Region
 #Region "Measurement File Handling"
-    Private filename As String
 
     Public testFile As Boolean
 
@@ -607,7 +606,7 @@ Public Class TimeDataCls
                     If dlg.ShowDialog() = Windows.Forms.DialogResult.Cancel Then End
 
                     filepath = dlg.FileName ' Set path of file, class, and system wide.
-                    filename = dlg.SafeFileName
+                    modMeasure.FileName = dlg.SafeFileName
                 End Using
                 testFile = open_data_file()
             Loop

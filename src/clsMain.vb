@@ -456,6 +456,7 @@ Public Class clsMain
 
     Private Sub tbScale_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbScale.Scroll
         source_.scale = tbScale.Value
+        source_.Plot.Refresh()
     End Sub
 
     Public Sub New()

@@ -294,16 +294,28 @@ Public Class ucPolarMap
             ImgWidth_ = CInt(Height - ImgHeight_ - 4)
             .pbPlot.Location = New Point(0, CInt(ImgHeight_ + 4))
             .pbPlot.Size = New Size(CInt(LeftWidth_), CInt(ImgWidth_))
+            ' The data area starts 30 px from the left and 10 px from the top; YTrans is the 0° row.
+            .width = .pbPlot.Width - 40
+            .height = .pbPlot.Height - 40
+            .YTrans = 10 + .height / 2
 
         End With
         With plots(2)
             .pbPlot.Location = New Point(0, 0)
             .pbPlot.Size = New Size(CInt(LeftWidth_ + 30), CInt(ImgHeight_))
+            ' Same frequency axis as the map below; YTrans is the 0 dB line.
+            .width = plots(0).width
+            .height = .pbPlot.Height - 40
+            .YTrans = 10 - .YMax * .YScale
 
         End With
         With plots(1)
             .pbPlot.Location = New Point(CInt(LeftWidth_ + 4), CInt(ImgHeight_ + 4))
             .pbPlot.Size = New Size(CInt(mParentHgt), CInt(ImgWidth_))
+            ' The half circle is centred at the left edge of the data area (YTrans) and must fit
+            ' the width as well as the height.
+            .height = Math.Min(.pbPlot.Height - 20, 2 * (.pbPlot.Width - 60))
+            .YTrans = .pbPlot.Height / 2
 
         End With
         'Do Legend Picture Box

@@ -42,36 +42,29 @@ Module Program
         Return file
     End Function
 
-    ''' <summary>A new main form, with the plots unset as in a new process.</summary>
-    Function NewProgram() As clsMain
-        Plots(0) = Nothing
-        Return Global.Measure.My.MyProject.Forms.clsMain
-    End Function
-
     ''' <summary>
-    ''' Starts the program on a file: the main form is created as My.Forms creates it, the file is
-    ''' loaded as Selectfile loads it, then the form is shown so Main_Shown reads params.xml (a copy
-    ''' in the temp folder), paints the tree and sets up the plots.
+    ''' Starts the program on a file as My.MyApplication starts it: the main form is shown, and
+    ''' Main_Shown's Open dialog is answered with the file. params.xml is a copy in the temp folder.
     ''' </summary>
     Function StartProgram(ByVal file As String) As clsMain
-        Dim main As clsMain = NewProgram()
+        Plots(0) = Nothing ' as in a new process
+        Dim main As clsMain = Global.Measure.My.MyProject.Forms.clsMain
         XMLData.XML_Path = Path.Combine(Folder, "params.xml")
         IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "params.xml"), XMLData.XML_Path, True)
-        filepath = file
-        Impulse.testFile = Impulse.open_data_file()
         ' Mono paints the hidden tabs too; no error box may come up.
         Assert.Empty(Boxes(Sub()
                                main.Show()
                                Application.DoEvents()
-                           End Sub))
+                           End Sub, FileAnswer(file)))
         Return main
     End Function
 
     ''' <summary>
-    ''' Runs act, closing each message box it shows; returns their texts, and the messages of
-    ''' exceptions left unhandled in event handlers (Mono would show its error dialog for them).
+    ''' Runs act, closing each message box it shows and handing any other dialog to answer; returns
+    ''' the boxes' texts, and the messages of exceptions left unhandled in event handlers (Mono
+    ''' would show its error dialog for them).
     ''' </summary>
-    Function Boxes(ByVal act As Action) As List(Of String)
+    Function Boxes(ByVal act As Action, Optional ByVal answer As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New List(Of String)
         Dim unhandled As Threading.ThreadExceptionEventHandler = Sub(s, e) seen.Add(e.Exception.Message)
         AddHandler Application.ThreadException, unhandled
@@ -81,6 +74,8 @@ Module Program
                                        If f.GetType().Name = "MessageBoxForm" Then
                                            seen.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                                            f.Close()
+                                       ElseIf f.Modal AndAlso answer IsNot Nothing Then
+                                           answer(f)
                                        End If
                                    Next
                                End Sub
@@ -91,16 +86,44 @@ Module Program
         Return seen
     End Function
 
+    ''' <summary>Answers an Open or Save dialog with file.</summary>
+    Function FileAnswer(ByVal file As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim all = AllControls(f)
+                   all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   all.OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+               End Sub
+    End Function
+
+    Function AllControls(ByVal parent As Control) As List(Of Control)
+        Dim all As New List(Of Control)
+        For Each c As Control In parent.Controls
+            all.Add(c)
+            all.AddRange(AllControls(c))
+        Next
+        Return all
+    End Function
+
     ''' <summary>Shows and selects the tree node of group whose text starts with name, and double-clicks it.</summary>
     Sub DoubleClickNode(ByVal main As clsMain, ByVal group As String, ByVal name As String)
         main.tvData.SelectedNode = main.tvData.Nodes(group).Nodes.Cast(Of TreeNode).First(Function(n) n.Text.StartsWith(name & " ="))
         main.tvData.SelectedNode.EnsureVisible()
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main.tvData, {EventArgs.Empty})
+        Raise(main.tvData, "OnDoubleClick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Raises a protected On... event method of a control, as the user's action does.</summary>
+    Sub Raise(ByVal c As Control, ByVal name As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
     ''' <summary>Types text into the open edit box and presses Enter.</summary>
     Sub EnterValue(ByVal main As clsMain, ByVal text As String)
         main.txtEdit.Text = text
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main.txtEdit, {New KeyEventArgs(Keys.Return)})
+        Raise(main.txtEdit, "OnKeyDown", New KeyEventArgs(Keys.Return))
+    End Sub
+
+    ''' <summary>Clicks Update; the analysis must show no error box.</summary>
+    Sub Analyse(ByVal main As clsMain)
+        Assert.Empty(Boxes(Sub() main.Button1.PerformClick()))
     End Sub
 End Module

@@ -15,11 +15,12 @@ Public Class StartTests
             ' window start is set 5 samples before "# First".
             Assert.Same(main.Time, Impulse.PicPlot_.Parent)
             Assert.Equal(195 / 44.1, Impulse.win.Start, 4)
-            Impulse.CurNum = Enumerable.Range(0, 3000).OrderByDescending(Function(i) Math.Abs(Impulse.TimeInputData(i, 0))).First()
+            Dim peak As Integer = Enumerable.Range(0, 3000).OrderByDescending(Function(i) Math.Abs(Impulse.TimeInputData(i, 0))).First()
+            Impulse.CurNum = peak
             Assert.Equal(1, Math.Abs(Impulse.Value), 9)
             Using bmp As New Drawing.Bitmap(Impulse.PicPlot_.Width, Impulse.PicPlot_.Height)
                 Impulse.PicPlot_.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
-                Dim x As Integer = CInt(Impulse.TimeToScreen(CSng(Impulse.CurNum / 44.1)))
+                Dim x As Integer = CInt(Impulse.TimeToScreen(CSng(peak / 44.1)))
                 Assert.Contains(Enumerable.Range(20, bmp.Height - 60), Function(y) bmp.GetPixel(x, y).ToArgb() = Drawing.Color.Black.ToArgb())
             End Using
         Finally
