@@ -4,7 +4,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Test helpers: measurement files in a temp folder, the program started as My.MyApplication
-''' starts it, and a watch that answers the program's message boxes.
+''' starts it, and a watch that answers the program's message boxes and dialogs.
 ''' </summary>
 Module Program
     Public ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "MeasureTests")).FullName
@@ -25,7 +25,7 @@ Module Program
 
     ''' <summary>
     ''' Writes a Holm text export: header lines, the "##" title line and one row per sample. Each
-    ''' angle's treble corner falls off the axis; titles are "Amp (deg)" unless fixed is set.
+    ''' angle's treble corner falls off the axis; titles are "Amp (deg)" unless fixedTitles is set.
     ''' </summary>
     Function WriteHolm(ByVal name As String, ByVal degrees() As Integer, Optional ByVal fixedTitles As Boolean = False,
                        Optional ByVal header As String = "# Samplerate;44100" & vbCrLf & "# First;-200") As String
