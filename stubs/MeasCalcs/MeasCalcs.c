@@ -102,15 +102,21 @@ void Smooth(double *data, const double *freqs, int n, int type)
     free(orig);
 }
 
+/* Sum over n of A_n h_n(kr) P_n(cos theta), or with h_n' where derivative is set. */
+static double complex series(const Complex *A, int N, double theta, double f, double r, int derivative)
+{
+    double complex h[MAX_COEF + 2], dh[MAX_COEF + 2], sum = 0;
+    double P[MAX_COEF + 2];
+    hankel(N, wavenumber(f) * r, h, dh);
+    gsl_sf_legendre_Pl_array(N, cos(theta), P);
+    for (int n = 0; n < N; n++) sum += unpack(A[n]) * (derivative ? dh[n] : h[n]) * P[n];
+    return sum;
+}
+
 /* Pressure of the coefficients A at (r, theta). */
 static double complex pressure(const Complex *A, int N, double theta, double f, double r)
 {
-    double complex h[MAX_COEF + 2], p = 0;
-    double P[MAX_COEF + 2];
-    hankel(N, wavenumber(f) * r, h, NULL);
-    gsl_sf_legendre_Pl_array(N, cos(theta), P);
-    for (int n = 0; n < N; n++) p += unpack(A[n]) * h[n] * P[n];
-    return p;
+    return series(A, N, theta, f, r, 0);
 }
 
 /* Coefficients of a source with velocity coefficients V on a sphere of radius a, behind the
@@ -196,12 +202,7 @@ Complex CalPolar(const Complex *A, int N, double theta, double f, double r, doub
 /* Radial particle velocity at R. */
 Complex CalVelocity(const Complex *A, int N, double theta, double f, double R)
 {
-    double complex h[MAX_COEF + 2], dh[MAX_COEF + 2], v = 0;
-    double P[MAX_COEF + 2];
-    hankel(N, wavenumber(f) * R, h, dh);
-    gsl_sf_legendre_Pl_array(N, cos(theta), P);
-    for (int n = 0; n < N; n++) v += unpack(A[n]) * dh[n] * P[n];
-    return pack(v / (I * AIR_DENSITY * SOUND_SPEED));
+    return pack(series(A, N, theta, f, R, 1) / (I * AIR_DENSITY * SOUND_SPEED));
 }
 
 /* Radiated power. */
