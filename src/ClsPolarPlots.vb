@@ -157,6 +157,7 @@ Public Class ClsPolarPlots
                 colors(1) = ucPolarMap.GetColor(6)
                 Grad_Brush = New LinearGradientBrush(points(0), points(1), colors(0), colors(1))
                 plot_.Graphics.FillRectangle(Grad_Brush, rec)  'fill data using brush
+                Grad_Brush.Dispose()
                 rec.Y = rec.Y + rec.Height
                 points(1).Y = rec.Y
                 points(0).Y = rec.Y + rec.Height
@@ -179,6 +180,7 @@ Public Class ClsPolarPlots
                     points(1).Y = rec.Bottom
                     Grad_Brush = New LinearGradientBrush(points(0), points(1), colors(0), colors(1))
                     plot_.Graphics.FillRectangle(Grad_Brush, rec)  'fill data
+                    Grad_Brush.Dispose()
                 Next
                 rec.Y = points(1).Y
                 points(0) = rec.Location
@@ -322,7 +324,9 @@ Public Class ClsPolarPlots
                             data(2) = .PlotDataSet(i + 1, j + 1) - level + ucPolarMap.ScaleDb
                             data(3) = .PlotDataSet(i, j + 1) - level + ucPolarMap.ScaleDb
                             If get_line(rec, data, points) Then
-                                Plot_.DrawLine(ucPolarMap.GetLineType(level), points(0), points(1))
+                                Using LevelPen As Pen = ucPolarMap.GetLineType(level)
+                                    Plot_.DrawLine(LevelPen, points(0), points(1))
+                                End Using
                             End If
                         Next
                     Next
@@ -485,7 +489,9 @@ Public Class ClsPolarPlots
             YLoc = (i - YTicks_ + 1) * increment * YScale_ + YTrans_
             ' Each grid line uses the contour pen for its level, so the scale matches the map's
             ' contour styles.
-            plot_.DrawLine(ucPolarMap.GetLineType(CInt(ScaleBot + i * increment)), XTrans_ - 5, YLoc, width_ + 30 + 5, YLoc)
+            Using LevelPen As Pen = ucPolarMap.GetLineType(CInt(ScaleBot + i * increment))
+                plot_.DrawLine(LevelPen, XTrans_ - 5, YLoc, width_ + 30 + 5, YLoc)
+            End Using
             text = Format(ScaleBot + i * increment, "#0")
             Dim textSize As Size = TextRenderer.MeasureText(text, font_)
             pts.X = XTrans_ - textSize.Width - 5
@@ -512,14 +518,17 @@ Public Class ClsPolarPlots
 
         Try
             xa = XTrans_
-            ' Index 0 is the +90° point straight below the centre; the trace starts there and
-            ' joins each later angle with a straight segment.
-            ya = YTrans_ - (system_.PlotDataSet(Cursor_freq, 0) - XMin_) * YScale_ / 2.0
+            ' Index 0 is the +90° point straight above the centre, as draw_radial_angle labels it;
+            ' the trace starts there and joins each later angle with a straight segment.
+            db = system_.PlotDataSet(Cursor_freq, 0)
+            If db < ScaleBot Then db = ScaleBot
+            ya = YTrans_ + (db - XMin_) * YScale_ / 2.0
             For i = 1 To 2 * system_.NumInterpAngles
                 db = system_.PlotDataSet(Cursor_freq, i)
-                ' Index i maps to (N - i) * 90 / N degrees; with N = 18 that is 90° at i = 0, 0°
-                ' at i = 18 and -90° at i = 36, a 5° step.
-                angle = (system_.NumInterpAngles - i) * 90.0 / system_.NumInterpAngles
+                ' Index i is drawn at (i - N) * 90 / N screen degrees, as the cursor is (screen y
+                ' grows downward); with N = 18, i = 0 points up to the 90° label, i = 18 along 0°
+                ' and i = 36 down to -90°, a 5° step.
+                angle = (i - system_.NumInterpAngles) * 90.0 / system_.NumInterpAngles
                 If db < ScaleBot Then db = ScaleBot
                 ' YScale_ is negative, so the radius grows as db rises above XMin_.
                 length = (XMin_ - db) * YScale_ / 2.0
@@ -548,7 +557,6 @@ Public Class ClsPolarPlots
             plot_.DrawEllipse(Pens.Black, xa - 3, ya - 3, 6, 6)
         Catch
             MsgBox("Opps should not be here!!", , ToString)
-            Stop
         End Try
     End Sub
 
@@ -577,7 +585,6 @@ Public Class ClsPolarPlots
             plot_.DrawEllipse(Pens.Black, xPt - 3, yPt - 3, 6, 6)
         Catch ex As Exception
             MsgBox("draw_freq_resp error in Polar "" " & ex.Message & " "" ")
-            Stop
         End Try
     End Sub
 

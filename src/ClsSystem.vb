@@ -175,7 +175,7 @@ Public Class ClsSystem
             Next
 
         Catch ex As Exception
-            MsgBox("Error: ", , ToString())
+            MsgBox("Error: " & ex.Message, , ToString())
         End Try
     End Sub
 End Class

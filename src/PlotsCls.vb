@@ -7,10 +7,9 @@ Public Class PlotsCls
 
     Private LinePens() As Pen = {}
     ''' <summary>
-    ''' These are Shared, so a resize of any instance's PictureBox sets the plot area for every
-    ''' instance.
+    ''' Set by a resize of this instance's PictureBox.
     ''' </summary>
-    Private Shared Width_, Height_ As Integer
+    Private Width_, Height_ As Integer
     Private Shared font_ As New Font("Arial", 11, FontStyle.Regular, GraphicsUnit.Pixel)
     ''' <summary>
     ''' Log (dB) and linear modes keep separate Y ranges. YMin, YMax, name and YLabel read and write
@@ -322,7 +321,8 @@ Public Class PlotsCls
 
                 For i = 0 To ModPlotsMap.system_.NumLogPts - 1
                     Pts(i).X = XScale_ * (Log10(ModNumerical.Freqs(i) / 2) - XMin_) + XTrans_
-                    Pts(i).Y = YScale_ * GetValue(i, k) + YTrans_
+                    ' The same Y mapping as DrawFreqY's grid and labels.
+                    Pts(i).Y = YScale_ * (GetValue(i, k) - YMax_ + (YMax_ - YMin_) / YTicks_) + YTrans_
                 Next
 
                 ' Each pen must exist. Pens are only made for PlotType 0 or 1, and any drawing
@@ -379,10 +379,10 @@ Public Class PlotsCls
     Private Sub PicPlot__MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicPlot_.MouseDown
         Dim X As Single
         If e.Button = Windows.Forms.MouseButtons.Left Then
-            ' Inverse of the X mapping, giving decades. Clicks right of XMax_ or left of 0 are
+            ' Inverse of the X mapping, giving decades. Clicks right of XMax_ or left of XMin_ are
             ' ignored.
             X = (e.X - 40) / XScale_ + XMin_
-            If X > XMax_ Or X < 0 Then Exit Sub
+            If X > XMax_ Or X < XMin_ Then Exit Sub
             CursorX = X
             CursorOn = True
             PicPlot_.Refresh()
@@ -398,7 +398,7 @@ Public Class PlotsCls
         If CursorOn Then
 
             X = (e.X - 40) / XScale_ + XMin_
-            If X > XMax_ Or X < 0 Then Exit Sub
+            If X > XMax_ Or X < XMin_ Then Exit Sub
 
             CursorX = X
             PicPlot_.Refresh()

@@ -174,7 +174,7 @@ Public Class TimeDataCls
             CurAng = CurAngle_
         End Get
         Set(ByVal Value As Integer)
-            If Value <= Measure_.NumMeasAngles Then CurAngle_ = Value
+            If Value < Measure_.NumMeasAngles Then CurAngle_ = Value
         End Set
     End Property
     Public ReadOnly Property Value() As Double
@@ -331,14 +331,14 @@ Public Class TimeDataCls
             painted = True
         Catch
             MsgBox("Error in DrawImps in Plots")
-            Stop
         End Try
     End Sub
     Private Sub PicPlot__HandleCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PicPlot_.HandleCreated
         ' first must already hold the header value, so the file has to be loaded before this
-        ' handle is created. Otherwise first is 0 and the cursor starts 5 samples before zero.
+        ' handle is created. Otherwise first is 0 and the cursor starts at zero; it never starts
+        ' before sample 0, which neither Value nor the window can read.
         ' Example: first = 200 at 44.1 samples/ms gives 195 / 44.1 ≈ 4.42 ms.
-        CursorX = (first - 5) / sampleRateMS
+        CursorX = Math.Max(first - 5, 0) / sampleRateMS
         CursorOn = True
         win.StartSet = True
         win.Start = CursorX

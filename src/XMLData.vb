@@ -136,7 +136,8 @@ Module XMLData
 
             For i = 1 To .ChildNodes.Count - 1
                 For j = 0 To .ChildNodes(i).ChildNodes.Count - 1
-                    .ChildNodes(i).ChildNodes(j).InnerText = CStr(Param(num).value)
+                    ' Written with "." as the decimal point, the one Val reads back.
+                    .ChildNodes(i).ChildNodes(j).InnerText = Param(num).value.ToString(Globalization.CultureInfo.InvariantCulture)
                     num += 1
                 Next
             Next

@@ -316,6 +316,7 @@ Public Class clsMain
                 numb = InStr(NodeText, " = ", CompareMethod.Text)
                 NodeText = Mid(nodedata.Text, numb + 3)
                 rowheight = InStr(NodeText, " ", CompareMethod.Text)   ' Does not allow units.
+                If rowheight = 0 Then rowheight = Len(NodeText) + 1 ' A value shown without units.
                 txtEdit.Text = Mid(FullPath, EqualLoc + 1, rowheight)
                 ' The tree stays disabled until txtedit_KeyDown accepts a value or reports an
                 ' error, so nodedata cannot change while the edit is open.

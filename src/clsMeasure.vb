@@ -83,8 +83,8 @@ Public Class clsMeasure
 
     ''' <summary>
     ''' Transforms every angle's impulse, maps it to log frequencies and normalises all angles by
-    ''' one common peak. Returns "OK" or the ApplicationException message; other exceptions
-    ''' propagate.
+    ''' one common peak. Returns "OK", or the message of an ApplicationException here or of
+    ''' CalcSpatial; other exceptions propagate.
     ''' </summary>
     Public Function LinToLogInterp() As String
         Dim AMag(0 To 2 * NumFFTPts_ - 1) As Double
@@ -140,7 +140,7 @@ Public Class clsMeasure
                 Next
                 ' CalcSpatial reads system_.LogData, so it must follow normalisation.
                 If Modal_ IsNot Nothing Then
-                    Modal_.CalcSpatial()
+                    LinToLogInterp = Modal_.CalcSpatial()
                 End If
                 clsMain.PBprogress.Value += 10
                 If PolarMap_ IsNot Nothing Then

@@ -47,11 +47,11 @@ Public Class clsModal
             Return NumCoef_
         End Get
         Set(ByVal Value As Integer)
-            ' Values outside 1 to 30 leave NumCoef_ unchanged.
+            ' Values outside 1 to 30 leave NumCoef_, and the stored setting, unchanged.
             If Value >= 1 And Value <= 30 Then
                 NumCoef_ = Value
             End If
-            XMLData.Param(3).value = Value
+            XMLData.Param(3).value = NumCoef_
         End Set
     End Property
     Public Property CurrentTime() As Double

@@ -210,6 +210,7 @@ Public Class ucPolarMap
             LinearGrad(1).Y = OneColorLevel_.Y
             Dim colorGrad As New LinearGradientBrush(LinearGrad(0), LinearGrad(1), ColorsInGradient(0), ColorsInGradient(1))
             plot_.Graphics.FillRectangle(colorGrad, OneColorLevel_) ' Draw Rectangle
+            colorGrad.Dispose()
 
             ' Do some setup for first full gradient
             OneColorLevel_.Y = OneColorLevel_.Y + OneColorLevel_.Height
@@ -233,6 +234,7 @@ Public Class ucPolarMap
                 LinearGrad(1).Y = OneColorLevel_.Bottom
                 colorGrad = New LinearGradientBrush(LinearGrad(0), LinearGrad(1), ColorsInGradient(0), ColorsInGradient(1))
                 plot_.Graphics.FillRectangle(colorGrad, OneColorLevel_) ' Draw Rectangle
+                colorGrad.Dispose()
             Next
             OneColorLevel_.Y = LinearGrad(1).Y
             LinearGrad(0) = OneColorLevel_.Location
@@ -253,7 +255,9 @@ Public Class ucPolarMap
                 ' +6 dB sits at the 10 pixel top margin. At 6.25 px/dB, 0 dB falls at y = 47.5.
                 LinearGrad(0).Y = ((6 - LineLev_) * plscale_) + 10
                 LinearGrad(1).Y = LinearGrad(0).Y
-                plot_.Graphics.DrawLine(GetLineType(LineLev_), LinearGrad(0), LinearGrad(1))
+                Using LevelPen As Pen = GetLineType(LineLev_)
+                    plot_.Graphics.DrawLine(LevelPen, LinearGrad(0), LinearGrad(1))
+                End Using
                 ' Only multiples of 3 dB get a text label.
                 If LineLev_ Mod 3 = 0 Then
 
@@ -269,8 +273,9 @@ Public Class ucPolarMap
             ' Now do top line
             LinearGrad(0).Y = ((12 - ColorLevels(NumColorLevels - 1)) * plscale_) + 10
             LinearGrad(1).Y = LinearGrad(0).Y
-            plot_.Graphics.DrawLine(GetLineType(12 - ColorLevels(NumColorLevels - 1)), _
-                                    LinearGrad(0), LinearGrad(1))
+            Using LevelPen As Pen = GetLineType(12 - ColorLevels(NumColorLevels - 1))
+                plot_.Graphics.DrawLine(LevelPen, LinearGrad(0), LinearGrad(1))
+            End Using
             Levtext_ = ColorLevels(NumColorLevels - 1) - 6
             LevWidth_ = TextRenderer.MeasureText(Levtext_, font_).Width
             textLocation_.x = CInt(LegendPicBox.Width - 40 - 20 - LevWidth_)
@@ -280,6 +285,7 @@ Public Class ucPolarMap
         Catch Excpt As ApplicationException
             MsgBox(Excpt.Message)
         End Try
+        pen_.Dispose()
     End Sub
 
     Private Sub ucPolarMap_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize

@@ -133,6 +133,15 @@ Public Class AnalysisTests
             Raise(map, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 30 + (map.Width - 40) \ 2, 10 + CInt((map.Height - 40) / 6), 0))
             Assert.Equal("Angle = 60°", readout("Angle"))
             Raise(map, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            ' At the top frequency the 90 degree level lies below the polar scale, so the polar
+            ' trace starts at the centre; like the data it is symmetric about the centre there.
+            Raise(map, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, map.Width - 12, 10 + (map.Height - 40) \ 2, 0))
+            Dim polar = PolarMap_.Controls(2)
+            Using bmp As New Drawing.Bitmap(polar.Width, polar.Height)
+                polar.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+                Dim rows = Enumerable.Range(40, polar.Height - 80).Where(Function(y) Enumerable.Range(29, 6).Any(Function(x) bmp.GetPixel(x, y).ToArgb() = Drawing.Color.Black.ToArgb())).ToList()
+                Assert.InRange(rows.Min() + rows.Max(), polar.Height - 4, polar.Height + 2)
+            End Using
             ' The map fills its data area up to the top row (the clip is in the box's own coordinates).
             Using bmp As New Drawing.Bitmap(map.Width, map.Height)
                 map.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))

@@ -47,4 +47,12 @@ Public Class StartTests
             main.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AFirstSampleBelowFiveStartsTheCursorAtZero()
+        Dim main = StartProgram(WriteHolm("first2.txt", {0, 30}, header:="# Samplerate;44100" & vbCrLf & "# First;-2"))
+        ' The cursor and the window start at zero, not before sample 0.
+        Assert.Equal(0, Impulse.win.Start)
+        main.Close()
+    End Sub
 End Class

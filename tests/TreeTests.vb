@@ -16,7 +16,14 @@ Public Class TreeTests
         Assert.Equal("type = 1/6 Octave", main.tvData.Nodes("smooth").Nodes(0).Text)
         DoubleClickNode(main, "freq", "points")
         Assert.Equal(1024, Measure_.NumFFTPts)
-        main.Close()
+        ' Written with "." under a comma-decimal culture too, as Val reads it back.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            main.Close()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Dim xml As New Xml.XmlDocument
         xml.Load(XMLData.XML_Path)
         Assert.Equal("3", xml.SelectSingleNode("//time/blend").InnerText)
