@@ -137,14 +137,12 @@ Public Class AnalysisTests
             ' trace starts at the centre; like the data it is symmetric about the centre there.
             Raise(map, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, map.Width - 12, 10 + (map.Height - 40) \ 2, 0))
             Dim polar = PolarMap_.Controls(2)
-            Using bmp As New Drawing.Bitmap(polar.Width, polar.Height)
-                polar.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Using bmp = Picture(polar)
                 Dim rows = Enumerable.Range(40, polar.Height - 80).Where(Function(y) Enumerable.Range(29, 6).Any(Function(x) bmp.GetPixel(x, y).ToArgb() = Drawing.Color.Black.ToArgb())).ToList()
                 Assert.InRange(rows.Min() + rows.Max(), polar.Height - 4, polar.Height + 2)
             End Using
             ' The map fills its data area up to the top row (the clip is in the box's own coordinates).
-            Using bmp As New Drawing.Bitmap(map.Width, map.Height)
-                map.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Using bmp = Picture(map)
                 Assert.NotEqual(map.BackColor.ToArgb(), bmp.GetPixel(map.Width \ 3, 14).ToArgb())
             End Using
             ' Right-click options: OK applies them, Cancel keeps them.
@@ -184,8 +182,7 @@ Public Class AnalysisTests
             ' The 0 degree spoke ends at PlotRadius (1 + 100 v) right of the centre (20 dB is 100).
             Dim plot = source_.Plot, r As Double = plot.Height / 4
             Dim tip As Integer = CInt(plot.Height / 2 + r * (1 + 100 * Modal_.PolarVelocity(120, 0)))
-            Using bmp As New Drawing.Bitmap(plot.Width, plot.Height)
-                plot.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Using bmp = Picture(plot)
                 Dim red = Enumerable.Range(0, bmp.Width).Where(Function(x) bmp.GetPixel(x, plot.Height \ 2).ToArgb() = Drawing.Color.Red.ToArgb())
                 Assert.InRange(red.Max(), tip - 3, tip + 1)
                 Assert.InRange(red.Min(), CInt(plot.Height / 2 + r) - 2, CInt(plot.Height / 2 + r) + 2)

@@ -122,6 +122,13 @@ Module Program
         Raise(main.txtEdit, "OnKeyDown", New KeyEventArgs(Keys.Return))
     End Sub
 
+    ''' <summary>The control as it paints now.</summary>
+    Function Picture(ByVal c As Control) As Drawing.Bitmap
+        Dim bmp As New Drawing.Bitmap(c.Width, c.Height)
+        c.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+        Return bmp
+    End Function
+
     ''' <summary>Clicks Update; the analysis must show no error box.</summary>
     Sub Analyse(ByVal main As clsMain)
         Assert.Empty(Boxes(Sub() main.Button1.PerformClick()))

@@ -18,8 +18,7 @@ Public Class StartTests
             Dim peak As Integer = Enumerable.Range(0, 3000).OrderByDescending(Function(i) Math.Abs(Impulse.TimeInputData(i, 0))).First()
             Impulse.CurNum = peak
             Assert.Equal(1, Math.Abs(Impulse.Value), 9)
-            Using bmp As New Drawing.Bitmap(Impulse.PicPlot_.Width, Impulse.PicPlot_.Height)
-                Impulse.PicPlot_.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Using bmp = Picture(Impulse.PicPlot_)
                 Dim x As Integer = CInt(Impulse.TimeToScreen(CSng(peak / 44.1)))
                 Assert.Contains(Enumerable.Range(20, bmp.Height - 60), Function(y) bmp.GetPixel(x, y).ToArgb() = Drawing.Color.Black.ToArgb())
             End Using
