@@ -8,9 +8,9 @@ Public Class ClsSystem
     Private LogRef_ As Double = 0
     Private LowPoint_ As Integer
     Private NumLogPts_ As Integer = 200
-    Private NumPlotAngles_ As Integer = 45
+    Private NumInterpAngles_ As Integer = 45
     Private ScaleAdjust_ As Double = 0
-    Private CurrentMeasure_ As Integer = 0
+    Private CurrentFreq_ As Integer = 0
     Private CurrentInterpAngle_ As Integer
 
     Private normalize_ As Boolean
@@ -26,10 +26,10 @@ Public Class ClsSystem
 
     Public Property NumInterpAngles() As Integer
         Get
-            Return NumPlotAngles_
+            Return NumInterpAngles_
         End Get
         Set(ByVal Value As Integer)
-            NumPlotAngles_ = Value
+            NumInterpAngles_ = Value
         End Set
     End Property
 
@@ -45,10 +45,10 @@ Public Class ClsSystem
 
     Public Property CurrentFreq() As Integer
         Get
-            Return CurrentMeasure_
+            Return CurrentFreq_
         End Get
         Set(ByVal Value As Integer)
-            CurrentMeasure_ = Value
+            CurrentFreq_ = Value
         End Set
     End Property
 

@@ -57,7 +57,7 @@ Public Class TimeDataCls
     Private UseWindow_ As Boolean = False 'Indicates a window is to be used
     Private painted As Boolean
     Private plotting As Boolean = False
-    Private SampleNums__ As Boolean
+    Private SampleNums_ As Boolean
     Private name_ As String
     Private YLabel_ As String
     Private Xlabel_ As String
@@ -228,10 +228,10 @@ Public Class TimeDataCls
     End Property
     Public Property SampleNums() As Boolean
         Get
-            SampleNums = SampleNums__
+            SampleNums = SampleNums_
         End Get
         Set(ByVal Value As Boolean)
-            SampleNums__ = Value
+            SampleNums_ = Value
         End Set
     End Property
 #End Region

@@ -20,7 +20,7 @@ Public Class clsModal
     Private CurrentTime_ As Double = 0.0
     Private PwrValue_ As Double
     Private CurrentCoef_ As Integer = 0
-    Private CurrentMeasure_ As Integer = 0
+    Private CurrentFreq_ As Integer = 0
     Private CurrentAngle_ As Integer
     Private Scale_ As Double
     Private Operational_ As Boolean = False
@@ -87,10 +87,10 @@ Public Class clsModal
     ''' </summary>
     Public Property CurrentFreq() As Integer
         Get
-            Return CurrentMeasure_
+            Return CurrentFreq_
         End Get
         Set(ByVal Value As Integer)
-            CurrentMeasure_ = Value
+            CurrentFreq_ = Value
         End Set
     End Property
 
@@ -104,7 +104,7 @@ Public Class clsModal
     End Property
     Public ReadOnly Property ModalMag() As Double
         Get
-            Return modalData(CurrentMeasure_, CurrentCoef_).mag * Scale_
+            Return modalData(CurrentFreq_, CurrentCoef_).mag * Scale_
         End Get
     End Property
     Friend ReadOnly Property PolarValue(ByVal iangle As Integer, ByVal ifreq As Integer, ByVal time As Double, ByVal fieldPt As Double) As Complex
