@@ -589,53 +589,53 @@ Public Class ClsPolarPlots
     End Sub
 
     Public Sub draw_circle_angle(ByVal plot_ As Graphics)
-        Dim j, diameter, radius As Integer
+        Dim j, radius, ringStep As Integer
         Dim text As String
-        Dim XLoc As Single
+        Dim diameter As Single
         Dim startangle As Integer = 91
         Dim sweepangle As Integer = -182
         Dim pts As Point
-        radius = CInt(height_ / 2.0 / 7.0)
+        ringStep = CInt(height_ / 2.0 / 7.0)
         For j = 1 To 7
-            diameter = j * radius
-            XLoc = 2 * diameter
+            radius = j * ringStep
+            diameter = 2 * radius
             ' GDI+ angles run clockwise from +x, so starting at 91° and sweeping -182° draws the
             ' right half circle with 1° of overlap at each end.
-            plot_.DrawArc(penThinBlack, XTrans_ - diameter, YTrans_ - diameter, XLoc, XLoc, startangle, sweepangle)
+            plot_.DrawArc(penThinBlack, XTrans_ - radius, YTrans_ - radius, diameter, diameter, startangle, sweepangle)
             ' Ring j is labelled XMin_ plus j sevenths of the range, so the outer ring reads
             ' XMax_.
             text = Format(XMin_ + j * (XMax_ - XMin_) / 7.0, "#0")
             Dim textSize As Size = TextRenderer.MeasureText(text, font_)
             pts.X = 30 - textSize.Width
-            pts.Y = YTrans_ - diameter - textSize.Height / 2
+            pts.Y = YTrans_ - radius - textSize.Height / 2
             TextRenderer.DrawText(plot_, text, font_, pts, Color.Black)
         Next
     End Sub
     Public Sub draw_radial_angle(ByVal plot_ As Graphics)
         Dim angle As Single
-        Dim pPtr As Pen
+        Dim SpokePen As Pen
         Dim pts As Point
         Dim xPt, yPt As Integer
-        Dim Xida, Yida As Single
+        Dim XInner, YInner As Single
         Dim text As String
         Dim increment As Single = 15.0
-        Dim t1, t2 As Integer
+        Dim spoke, YOffset As Integer
         Dim textSize As Size
 
-        For t1 = 0 To 12
-            angle = (t1 - 6) * increment
+        For spoke = 0 To 12
+            angle = (spoke - 6) * increment
             ' Screen y grows downward, so spokes above the centre have negative angles and are
             ' labelled with the sign flipped. Every third spoke (45°) is solid and labelled.
             text = Format(-angle, "##0")
-            t2 = Round(Sin(angle * (PI / 180.0)) * height_ / 2)
+            YOffset = Round(Sin(angle * (PI / 180.0)) * height_ / 2)
             xPt = Round(Cos(angle * (PI / 180.0)) * height_ / 2)
-            Yida = t2 / 8 + YTrans_
-            Xida = xPt / 8 + XTrans_
-            yPt = Round(1.05 * t2 + YTrans_)
+            YInner = YOffset / 8 + YTrans_
+            XInner = xPt / 8 + XTrans_
+            yPt = Round(1.05 * YOffset + YTrans_)
             xPt = Round(1.05 * xPt + XTrans_)
             textSize = TextRenderer.MeasureText(text, font_)
-            If t1 Mod 3 = 0 Then
-                pPtr = penThinBlack
+            If spoke Mod 3 = 0 Then
+                SpokePen = penThinBlack
                 pts.X = xPt
                 ' Upper-half labels sit above the spoke end, lower-half labels below it.
                 If angle <= 0.0 Then
@@ -645,14 +645,14 @@ Public Class ClsPolarPlots
                 End If
                 TextRenderer.DrawText(plot_, text, font_, pts, Color.Black)
             Else
-                pPtr = PenThinDotGray
+                SpokePen = PenThinDotGray
             End If
-            plot_.DrawLine(pPtr, Xida, Yida, xPt, yPt)
+            plot_.DrawLine(SpokePen, XInner, YInner, xPt, yPt)
         Next
     End Sub
     Private Sub DrawDI(ByVal plot_ As Graphics)
-        Dim XPts As Single = 12
-        Dim YPts As Single = 42
+        Dim PwrOffset As Single = 12
+        Dim DIOffset As Single = 42
         Dim PtsDI(system_.NumLogPts - 1) As PointF
         Dim PtsPwr(system_.NumLogPts - 1) As PointF
         Dim i As Integer
@@ -663,10 +663,10 @@ Public Class ClsPolarPlots
             For i = 0 To system_.NumLogPts - 1
                 PtsDI(i).X = (XTrans_) + i * width
                 PtsPwr(i).X = (XTrans_) + i * width
-                ' DI and power reuse the response's YScale_ but are shifted by the fixed YPts and
-                ' XPts offsets instead of YMax_.
-                PtsDI(i).Y = 10.0 + (system_.PlotDataDI(i, Cursor_angle) - YPts) * YScale_
-                PtsPwr(i).Y = 10.0 + (system_.PlotDataPwr(i) - XPts) * YScale_
+                ' DI and power reuse the response's YScale_ but are shifted by the fixed DIOffset
+                ' and PwrOffset instead of YMax_.
+                PtsDI(i).Y = 10.0 + (system_.PlotDataDI(i, Cursor_angle) - DIOffset) * YScale_
+                PtsPwr(i).Y = 10.0 + (system_.PlotDataPwr(i) - PwrOffset) * YScale_
             Next
             ' Power is drawn first so the white DI curve stays on top where they meet.
             plot_.DrawCurve(PenThickRed, PtsPwr)
@@ -675,7 +675,7 @@ Public Class ClsPolarPlots
             'draw cursor
             Dim DI As Double = system_.PlotDataDI(Cursor_freq, Cursor_angle)
             Dim xPt As Single = width_ * Cursor_freq / (system_.NumLogPts - 1) + 30
-            Dim yPt As Single = 10.0 + (DI - YPts) * YScale_
+            Dim yPt As Single = 10.0 + (DI - DIOffset) * YScale_
             plot_.DrawEllipse(Pens.White, xPt - 3, yPt - 3, 6, 6)
         Catch
             MsgBox("draw_DI - oops, should not be here!")

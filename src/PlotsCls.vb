@@ -391,7 +391,7 @@ Public Class PlotsCls
 
     End Sub
 
-    Private Sub PicBox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicPlot_.MouseMove
+    Private Sub PicPlot__MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicPlot_.MouseMove
         Dim X As Single
 
         ' Tracks only while the left button is held. CursorOn is set on down and cleared on up.

@@ -151,7 +151,7 @@ Public Class SourceCls
 
         Dim temp As Single
         Dim Radius As Single
-        Dim Rectar As RectangleF
+        Dim RingRect As RectangleF
 
         'find center of velocity pattern
         YScale = (Plot.Height / 2)
@@ -160,31 +160,31 @@ Public Class SourceCls
 
         ' Base square has side Height / 2 and sits at Height / 4, so it is centred on the plot.
         ' PlotRadius becomes Height / 4.
-        Rectar.Width = Radius
-        Rectar.Height = Radius
+        RingRect.Width = Radius
+        RingRect.Height = Radius
         temp = Plot.Height / 4
-        Rectar.X = temp
-        Rectar.Y = Rectar.X
-        PlotRadius = Rectar.Width / 2
+        RingRect.X = temp
+        RingRect.Y = RingRect.X
+        PlotRadius = RingRect.Width / 2
 
         PenThinDotGray.DashStyle = Drawing2D.DashStyle.DashDotDot
         For I As Single = 1.2 To 1.8 Step 0.2
-            Rectar.Width = I * Radius
-            Rectar.Height = Rectar.Width
+            RingRect.Width = I * Radius
+            RingRect.Height = RingRect.Width
             ' Keeps each ring centred. With Height 400, I = 1.2 gives a diameter of 240 at X = 80,
             ' centre 200.
-            Rectar.X = temp - (I - 1) * Radius / 2
-            Rectar.Y = Rectar.X
-            e.Graphics.DrawArc(PenThinDotGray, Rectar, 0, 360)
+            RingRect.X = temp - (I - 1) * Radius / 2
+            RingRect.Y = RingRect.X
+            e.Graphics.DrawArc(PenThinDotGray, RingRect, 0, 360)
 
         Next
 
 
         DrawVelocity(e.Graphics)
 
-        ' Rectar still holds the last ring from the loop, so the thick outline is redrawn over it
+        ' RingRect still holds the last ring from the loop, so the thick outline is redrawn over it
         ' and over the pattern.
-        e.Graphics.DrawArc(PenThickBlack, Rectar, 0, 360)
+        e.Graphics.DrawArc(PenThickBlack, RingRect, 0, 360)
 
     End Sub
 

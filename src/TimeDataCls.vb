@@ -255,7 +255,7 @@ Public Class TimeDataCls
 
     Sub DrawImps(ByVal Plot_ As Graphics)
         Dim lastX, lastY As Single
-        Dim talkX, talkY As Single
+        Dim nextX, nextY As Single
         Dim ImpPoints(), p As PointF
         Dim current As Integer
         Dim CurY As Single
@@ -305,11 +305,11 @@ Public Class TimeDataCls
                 ' BlendWidth must not be zero, because a zero Step makes this loop run forever. A
                 ' step of BlendWidth / 20 gives about 41 points across the taper.
                 For window_incr = -BlendWidth To BlendWidth Step BlendWidth / 20
-                    talkX = TimeToScreen(win.End_ - win.Start + window_incr)
-                    talkY = WindowData(win.intTimeEnd + CInt(window_incr * sampleRateMS)) * YScale_ + YTrans_
-                    Plot_.DrawLine(penCursorEnd, lastX, lastY, talkX, talkY)
-                    lastX = talkX
-                    lastY = talkY
+                    nextX = TimeToScreen(win.End_ - win.Start + window_incr)
+                    nextY = WindowData(win.intTimeEnd + CInt(window_incr * sampleRateMS)) * YScale_ + YTrans_
+                    Plot_.DrawLine(penCursorEnd, lastX, lastY, nextX, nextY)
+                    lastX = nextX
+                    lastY = nextY
                 Next window_incr
             ElseIf win.EndSet Then
                 Plot_.DrawLine(penCursorEnd, TimeToScreen(win.Start), YTrans_, TimeToScreen(win.Start), YScale_ + YTrans_)
@@ -319,11 +319,11 @@ Public Class TimeDataCls
                 lastX = TimeToScreen(win.End_ - BlendWidth)
                 lastY = (YScale_ + YTrans_)
                 For window_incr = -BlendWidth To BlendWidth Step BlendWidth / 20
-                    talkX = TimeToScreen(win.End_ + window_incr)
-                    talkY = WindowData(win.intTimeEnd + CInt(window_incr * sampleRateMS)) * YScale_ + YTrans_
-                    Plot_.DrawLine(penCursorEnd, lastX, lastY, talkX, talkY)
-                    lastX = talkX
-                    lastY = talkY
+                    nextX = TimeToScreen(win.End_ + window_incr)
+                    nextY = WindowData(win.intTimeEnd + CInt(window_incr * sampleRateMS)) * YScale_ + YTrans_
+                    Plot_.DrawLine(penCursorEnd, lastX, lastY, nextX, nextY)
+                    lastX = nextX
+                    lastY = nextY
                 Next window_incr
             ElseIf win.StartSet Then
                 Plot_.DrawLine(penCursorStart, TimeToScreen(win.Start), Height_ + 20, TimeToScreen(win.Start), 20)
@@ -456,7 +456,7 @@ Public Class TimeDataCls
             PicPlot_.Refresh()
         End If
     End Sub
-    Private Sub PicBox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicPlot_.MouseMove
+    Private Sub PicPlot__MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicPlot_.MouseMove
         Dim mouse As Single
         ' Dragging only moves the cursor after a left click that landed inside 0 to XMax.
         If CursorOn Then

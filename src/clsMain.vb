@@ -149,7 +149,7 @@ Public Class clsMain
 
     End Sub
 
-    Private Sub TrackMeasure_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackFreq.Scroll
+    Private Sub TrackFreq_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackFreq.Scroll
         If source_ Is Nothing Then
             Exit Sub
         End If
@@ -265,9 +265,9 @@ Public Class clsMain
         Dim Myloc As Point = New Point
         Dim Mysize As Size = New Size
 
-        Dim numb As Integer
+        Dim SeparatorLoc As Integer
         Dim TextWidth As Integer
-        Dim rowheight As Integer
+        Dim ValueLength As Integer
 
 
         ' Level 0 nodes are group headings and have no value to edit.
@@ -313,11 +313,11 @@ Public Class clsMain
 
                 txtEdit.Visible = True
                 txtEdit.BringToFront()
-                numb = InStr(NodeText, " = ", CompareMethod.Text)
-                NodeText = Mid(nodedata.Text, numb + 3)
-                rowheight = InStr(NodeText, " ", CompareMethod.Text)   ' Does not allow units.
-                If rowheight = 0 Then rowheight = Len(NodeText) + 1 ' A value shown without units.
-                txtEdit.Text = Mid(FullPath, EqualLoc + 1, rowheight)
+                SeparatorLoc = InStr(NodeText, " = ", CompareMethod.Text)
+                NodeText = Mid(nodedata.Text, SeparatorLoc + 3)
+                ValueLength = InStr(NodeText, " ", CompareMethod.Text)   ' Does not allow units.
+                If ValueLength = 0 Then ValueLength = Len(NodeText) + 1 ' A value shown without units.
+                txtEdit.Text = Mid(FullPath, EqualLoc + 1, ValueLength)
                 ' The tree stays disabled until txtedit_KeyDown accepts a value or reports an
                 ' error, so nodedata cannot change while the edit is open.
                 tvData.Enabled = False

@@ -147,8 +147,7 @@ Public Class clsModal
     Public Function CalcSpatial() As String
         ' Sized from NumLogPts and NumCoef at call time; earlier coefficients are discarded.
         ReDim modalData(0 To system_.NumLogPts - 1, 0 To NumCoef - 1)
-        ' This local hides the test field inside this method.
-        Dim test As Integer
+        Dim ICoef As Integer
         Dim IFreq As Integer
         Dim psurMax As Double
         With system_
@@ -159,10 +158,10 @@ Public Class clsModal
                     Measure_.MeasureRadius, Measure_.TransFreq, Measure_.LFGain, source_.SphereRadius, source_.SourceRadius, source_.Resonance, source_.Q, clsMain.CBDipole.CheckState)
 
                 psurMax = 0.0
-                For test = 0 To NumCoef - 1
+                For ICoef = 0 To NumCoef - 1
                     For IFreq = 0 To .NumLogPts - 1
-                        If modalData(IFreq, test).mag > psurMax Then
-                            psurMax = modalData(IFreq, test).mag
+                        If modalData(IFreq, ICoef).mag > psurMax Then
+                            psurMax = modalData(IFreq, ICoef).mag
                         End If
                     Next
                 Next

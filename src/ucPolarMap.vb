@@ -289,17 +289,17 @@ Public Class ucPolarMap
     End Sub
 
     Private Sub ucPolarMap_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        Dim ImgHeight_, ImgWidth_, LeftWidth_ As Single
-        Dim mParentHgt As Single
+        Dim ImgHeight_, MapHeight_, LeftWidth_ As Single
+        Dim ThirdHeight_ As Single
 
         With plots(0)
             ' Split the window into thirds and leave space for DI plot in first third
-            mParentHgt = (Height + 30 - 4 + 20) / 3
-            LeftWidth_ = CInt(Width - mParentHgt - 4)
-            ImgHeight_ = mParentHgt
-            ImgWidth_ = CInt(Height - ImgHeight_ - 4)
+            ThirdHeight_ = (Height + 30 - 4 + 20) / 3
+            LeftWidth_ = CInt(Width - ThirdHeight_ - 4)
+            ImgHeight_ = ThirdHeight_
+            MapHeight_ = CInt(Height - ImgHeight_ - 4)
             .pbPlot.Location = New Point(0, CInt(ImgHeight_ + 4))
-            .pbPlot.Size = New Size(CInt(LeftWidth_), CInt(ImgWidth_))
+            .pbPlot.Size = New Size(CInt(LeftWidth_), CInt(MapHeight_))
             ' The data area starts 30 px from the left and 10 px from the top; YTrans is the 0° row.
             .width = .pbPlot.Width - 40
             .height = .pbPlot.Height - 40
@@ -317,7 +317,7 @@ Public Class ucPolarMap
         End With
         With plots(1)
             .pbPlot.Location = New Point(CInt(LeftWidth_ + 4), CInt(ImgHeight_ + 4))
-            .pbPlot.Size = New Size(CInt(mParentHgt), CInt(ImgWidth_))
+            .pbPlot.Size = New Size(CInt(ThirdHeight_), CInt(MapHeight_))
             ' The half circle is centred at the left edge of the data area (YTrans) and must fit
             ' the width as well as the height.
             .height = Math.Min(.pbPlot.Height - 20, 2 * (.pbPlot.Width - 60))
