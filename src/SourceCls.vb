@@ -132,7 +132,7 @@ Public Class SourceCls
             ' * velocity).
             theta = PI * i / 90
             X = (PlotRadius + scale_ * Modal_.PolarVelocity(CurrentFreq_, theta) * PlotRadius) * Cos(theta) + CX
-            Y = (PlotRadius + scale_ * Modal_.PolarVelocity(CurrentFreq_, theta) * PlotRadius) * Sin(theta) + CX
+            Y = (PlotRadius + scale_ * Modal_.PolarVelocity(CurrentFreq_, theta) * PlotRadius) * Sin(theta) + CY
             e.DrawLine(PenThickRed, CX, CY, X, Y)
         Next i
         ' Drawn after the spokes, so it covers them where they overlap. PlotRadius is set by
