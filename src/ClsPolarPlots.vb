@@ -532,8 +532,8 @@ Public Class ClsPolarPlots
                 If db < ScaleBot Then db = ScaleBot
                 ' YScale_ is negative, so the radius grows as db rises above XMin_.
                 length = (XMin_ - db) * YScale_ / 2.0
-                XPt = length * Cos(angle * (PI / 180.0)) + XTrans_
-                YPt = length * Sin(angle * (PI / 180.0)) + YTrans_
+                XPt = length * Cos(angle * DEGREE_TO_RADIAN) + XTrans_
+                YPt = length * Sin(angle * DEGREE_TO_RADIAN) + YTrans_
                 plot_.DrawLine(PenThickBlack, xa, ya, XPt, YPt)
                 xa = XPt
                 ya = YPt
@@ -541,8 +541,8 @@ Public Class ClsPolarPlots
             Next
             angle = (Cursor_angle - system_.NumInterpAngles) * 90.0 / system_.NumInterpAngles
             ' The cursor spoke runs from 1/8 to 1.02 times the outer radius height_ / 2.
-            xa = Cos(angle * (PI / 180.0)) * height_ / 2
-            ya = Sin(angle * (PI / 180.0)) * height_ / 2
+            xa = Cos(angle * DEGREE_TO_RADIAN) * height_ / 2
+            ya = Sin(angle * DEGREE_TO_RADIAN) * height_ / 2
             XPt = 1.02 * xa + XTrans_
             YPt = 1.02 * ya + YTrans_
             xa = xa / 8 + XTrans_
@@ -552,8 +552,8 @@ Public Class ClsPolarPlots
             db = system_.PlotDataSet(Cursor_freq, Cursor_angle)
             If db < ScaleBot Then db = ScaleBot
             length = (XMin_ - db) * YScale_ / 2.0
-            xa = length * Cos(angle * (PI / 180.0)) + XTrans_
-            ya = length * Sin(angle * (PI / 180.0)) + YTrans_
+            xa = length * Cos(angle * DEGREE_TO_RADIAN) + XTrans_
+            ya = length * Sin(angle * DEGREE_TO_RADIAN) + YTrans_
             plot_.DrawEllipse(Pens.Black, xa - 3, ya - 3, 6, 6)
         Catch
             MsgBox("Opps should not be here!!", , ToString)
@@ -627,8 +627,8 @@ Public Class ClsPolarPlots
             ' Screen y grows downward, so spokes above the centre have negative angles and are
             ' labelled with the sign flipped. Every third spoke (45°) is solid and labelled.
             text = Format(-angle, "##0")
-            YOffset = Round(Sin(angle * (PI / 180.0)) * height_ / 2)
-            xPt = Round(Cos(angle * (PI / 180.0)) * height_ / 2)
+            YOffset = Round(Sin(angle * DEGREE_TO_RADIAN) * height_ / 2)
+            xPt = Round(Cos(angle * DEGREE_TO_RADIAN) * height_ / 2)
             YInner = YOffset / 8 + YTrans_
             XInner = xPt / 8 + XTrans_
             yPt = Round(1.05 * YOffset + YTrans_)

@@ -7,8 +7,8 @@ Public Class ClsSystem
 
     Private LogRef_ As Double = 0
     Private LowPoint_ As Integer
-    Private NumLogPts_ As Integer = 200
-    Private NumInterpAngles_ As Integer = 45
+    Private NumLogPts_ As Integer = LogMaxPts
+    Private NumInterpAngles_ As Integer = MAX_ANGLE_POINT
     Private ScaleAdjust_ As Double = 0
     Private CurrentFreq_ As Integer = 0
     Private CurrentInterpAngle_ As Integer

@@ -95,10 +95,9 @@ Module ModNumerical
 
     End Structure
     ''' <summary>
-    ''' Must hold LogMaxPts elements, so keep the bound at LogMaxPts - 1 when either one
-    ''' changes.
+    ''' Holds LogMaxPts elements.
     ''' </summary>
-    Public Freqs(199) As Double '/LogMaxPts-1
+    Public Freqs(LogMaxPts - 1) As Double
     Public Const LogMaxPts As Integer = 200
     ''' <summary>
     ''' LITERS_TO_M3 (0.001) and CM_to_M (0.01) serve only as thresholds here. Magnitudes from

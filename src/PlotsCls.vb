@@ -34,9 +34,6 @@ Public Class PlotsCls
 
     Private YTrans_ As Integer = 20
 
-    ''' <summary>
-    ''' The mouse handlers and Paint hard-code this 40 as well, so change them together.
-    ''' </summary>
     Private XTrans_ As Integer = 40 'left side of plot
 
     Private XTicks_ As Integer
@@ -381,7 +378,7 @@ Public Class PlotsCls
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Inverse of the X mapping, giving decades. Clicks right of XMax_ or left of XMin_ are
             ' ignored.
-            X = (e.X - 40) / XScale_ + XMin_
+            X = (e.X - XTrans_) / XScale_ + XMin_
             If X > XMax_ Or X < XMin_ Then Exit Sub
             CursorX = X
             CursorOn = True
@@ -397,7 +394,7 @@ Public Class PlotsCls
         ' Tracks only while the left button is held. CursorOn is set on down and cleared on up.
         If CursorOn Then
 
-            X = (e.X - 40) / XScale_ + XMin_
+            X = (e.X - XTrans_) / XScale_ + XMin_
             If X > XMax_ Or X < XMin_ Then Exit Sub
 
             CursorX = X
@@ -428,7 +425,7 @@ Public Class PlotsCls
 
         'the plot rectangle
         Dim PlotRect As Rectangle
-        PlotRect.Location = New Point(40, 20)
+        PlotRect.Location = New Point(XTrans_, 20)
         PlotRect.Size = New Size(Width_, Height_)
 
         e.Graphics.FillRectangle(Brushes.LightGray, PlotRect)

@@ -49,9 +49,9 @@ Public Class SourceCls
         End Get
         Set(ByVal value As Double)
             SphereRadius_ = value
-            ' Param(5) holds the sphere volume divided by 0.001, which is litres if the radius is
+            ' Param(5) holds the sphere volume divided by LITERS_TO_M3, which is litres if the radius is
             ' in metres. The default 0.288 gives about 100.1.
-            XMLData.Param(5).value = CSng(4.0 / 3.0 * Math.PI * value ^ 3 / 0.001)
+            XMLData.Param(5).value = CSng(4.0 / 3.0 * Math.PI * value ^ 3 / LITERS_TO_M3)
         End Set
     End Property
     Public Property SourceRadius() As Double
@@ -61,7 +61,7 @@ Public Class SourceCls
         Set(ByVal value As Double)
             SourceRadius_ = value
             ' Example: 0.05 is stored as 5.
-            XMLData.Param(6).value = CSng(value / 0.01)
+            XMLData.Param(6).value = CSng(value / CM_to_M)
         End Set
     End Property
     Public Property Resonance() As Double
@@ -127,7 +127,7 @@ Public Class SourceCls
         CX = Plot.Height / 2
         CY = CX
 
-        For i = 0 To 45
+        For i = 0 To MAX_ANGLE_POINT
             ' 46 spokes from 0 to PI/2 in 2 degree steps. Spoke length is PlotRadius * (1 + scale_
             ' * velocity).
             theta = PI * i / 90
@@ -142,7 +142,7 @@ Public Class SourceCls
 
     Private Sub Plot_LoadCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles Plot.LoadCompleted
         ' Runs only when the PictureBox finishes an asynchronous image load.
-        clsMain.TrackFreq.Maximum = 199
+        clsMain.TrackFreq.Maximum = LogMaxPts - 1
     End Sub
 
     Private Sub Plot_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Plot.Paint

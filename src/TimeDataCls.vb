@@ -12,11 +12,11 @@ Public Class TimeDataCls
         ''' 44100 Hz gives 88.2, which becomes sample 88.
         ''' </summary>
         Function intTimeStart() As Integer
-            intTimeStart = Start * SampleRate_ / 1000
+            intTimeStart = Start * SampleRate_ / MilliSec
         End Function
 
         Function intTimeEnd() As Integer
-            intTimeEnd = End_ * SampleRate_ / 1000
+            intTimeEnd = End_ * SampleRate_ / MilliSec
         End Function
     End Structure
 #End Region
@@ -214,7 +214,7 @@ Public Class TimeDataCls
         Set(ByVal Value As Integer)
             SampleRate_ = Value
             ' For example, 48000 Hz gives 48 samples per ms.
-            sampleRateMS = Value / 1000
+            sampleRateMS = Value / MilliSec
         End Set
     End Property
     Public Property UseWindow() As Boolean

@@ -56,7 +56,7 @@ Public Class clsMain
                 Impulse.win.Start = 0
                 ' Resets the window to the whole visible span in samples. XMax is in ms, so 10 ms
                 ' at 48000 Hz gives 480 samples.
-                Impulse.win.End_ = CInt(Impulse.XMax * Impulse.SampleRate / 1000)
+                Impulse.win.End_ = CInt(Impulse.XMax * Impulse.SampleRate / MilliSec)
                 Impulse.win.On_ = False
             End If
             .PicPlot_.Refresh()
@@ -153,8 +153,8 @@ Public Class clsMain
         If source_ Is Nothing Then
             Exit Sub
         End If
-        ' The slider range of 0 to 199 sets CurrentFreq, so Freqs must hold at least 200 entries.
-        TrackFreq.Maximum = 199
+        ' The slider range of 0 to LogMaxPts - 1 sets CurrentFreq, one step per entry of Freqs.
+        TrackFreq.Maximum = LogMaxPts - 1
         source_.CurrentFreq = TrackFreq.Value
 
 
@@ -201,7 +201,7 @@ Public Class clsMain
                     ' taken from the polar map dB setting.
                     For r = 0 To system_.NumLogPts - 1
                         printStr = ""
-                        For ang = 0 To 45
+                        For ang = 0 To MAX_ANGLE_POINT
                             writestr = CType(Format(DbToLin(ucPolarMap.ScaleDb) * Modal_.PolarValue(ang, r, 0.0, Modal_.FieldR).mag(), "    0.000000"), Char())
                             printStr = printStr & New String(writestr)
                         Next

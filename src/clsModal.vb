@@ -110,7 +110,7 @@ Public Class clsModal
     Friend ReadOnly Property PolarValue(ByVal iangle As Integer, ByVal ifreq As Integer, ByVal time As Double, ByVal fieldPt As Double) As Complex
         Get
             ' Each iangle step is 2 degrees: 45 gives pi/2, 90 gives pi.
-            Dim Angle As Double = Math.PI / 2.0 * iangle / 45.0
+            Dim Angle As Double = PI_O_2 * iangle / MAX_ANGLE_POINT
 
             Return CalPolar(modalData(ifreq, 0), NumCoef_, Angle, Freqs(ifreq), fieldPt, source_.SphereRadius) * ComplexTime(time)
         End Get
