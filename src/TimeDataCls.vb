@@ -443,7 +443,7 @@ Public Class TimeDataCls
 
     Private CursorOn As Boolean
     Private Sub PicPlot__MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicPlot_.MouseDown
-        CursorOn = 0
+        CursorOn = False
         If e.Button = MouseButtons.Left Then
             Dim mouse As Single
             ' This is the inverse of TimeToScreen only while XMin is -1 and XMax is a whole
@@ -452,7 +452,7 @@ Public Class TimeDataCls
             mouse = ((e.X - 40) / XScale_) + XMin_
             If mouse > XMax_ Or mouse < 0 Then Exit Sub
             CursorX = mouse
-            CursorOn = 1
+            CursorOn = True
             PicPlot_.Refresh()
         End If
     End Sub
@@ -480,7 +480,6 @@ Public Class TimeDataCls
         Dim i As Integer = 0
         Dim temp() As String
         Dim j As Integer
-        Dim success As Boolean = False
         AngleType = 0
         Try
             Using FileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(filepath)
@@ -590,8 +589,7 @@ Public Class TimeDataCls
             ' Returning here leaves the result False, so Selectfile shows the dialog again.
             Exit Function
         End Try
-        success = True
-        Return success
+        Return True
     End Function
 
     ' Selectfile: Displays a fileopen dialog and reads incoming .txt placed
@@ -622,7 +620,6 @@ Public Class TimeDataCls
         Selectfile = filepath ' return the filepath
     End Function
     Function setScale() As Double
-        Dim scaled As Double
         Dim i As Integer
         Dim temp As Double = 0
 
@@ -633,9 +630,7 @@ Public Class TimeDataCls
         ' The peak of angle 0 becomes 1. For example, a peak of 0.25 gives a scale of 4. Other
         ' angles use the same factor and can exceed 1. An all-zero first column gives 1/0, which
         ' is infinity.
-        scaled = (1 / temp)
-
-        Return scaled
+        Return 1 / temp
     End Function
 #End Region
 End Class

@@ -105,7 +105,7 @@ Module XMLData
                 Case "freq\points" : .NumFFTPts = CInt(value) : transfer_params = 1
                 Case "smooth\type" : source_.SmoothType = CInt(value) : transfer_params = 2
                 Case "modal\coeffs" : Modal_.NumCoef = CInt(value) : transfer_params = 3
-                Case "modal\field" : Modal_.FieldR = CSng(value) : transfer_params = 4
+                Case "modal\field" : Modal_.FieldR = value : transfer_params = 4
                 ' Converts litres to the radius of a sphere of equal volume, r = (3V /
                 ' 4π)^(1/3); 1 litre gives about 0.062 m.
                 Case "source\volume" : source_.SphereRadius = (value * LITERS_TO_M3 * 0.75 / PI) ^ (1 / 3) : transfer_params = 5

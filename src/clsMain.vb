@@ -171,7 +171,6 @@ Public Class clsMain
 
         Dim filen As String
         Dim printStr As String
-        Dim writestr() As Char = New Char(12) {}
 
         Try
             Dim sDialog As New SaveFileDialog
@@ -202,8 +201,7 @@ Public Class clsMain
                     For r = 0 To system_.NumLogPts - 1
                         printStr = ""
                         For ang = 0 To MAX_ANGLE_POINT
-                            writestr = CType(Format(DbToLin(ucPolarMap.ScaleDb) * Modal_.PolarValue(ang, r, 0.0, Modal_.FieldR).mag(), "    0.000000"), Char())
-                            printStr = printStr & New String(writestr)
+                            printStr = printStr & Format(DbToLin(ucPolarMap.ScaleDb) * Modal_.PolarValue(ang, r, 0.0, Modal_.FieldR).mag(), "    0.000000")
                         Next
                         printStr = printStr + Format(Modal_(r), " 0.000000000")
                         .WriteLine(printStr)
@@ -335,12 +333,11 @@ Public Class clsMain
 
 
         tvData.Nodes.Clear()
-        Dim ins As Integer = 1
 
 
         ' Group 0 of the first XML child is skipped. count runs through Param as one flat list, so
         ' Param must hold the entries in the same order as the XML groups and their children.
-        For pg As Integer = ins To CType(ParamXML.DocumentElement.ChildNodes(0).ChildNodes.Count() - 1, Integer)
+        For pg As Integer = 1 To ParamXML.DocumentElement.ChildNodes(0).ChildNodes.Count - 1
 
             Dim newleg As String = Param(count).leg
             ' The key lookup on the next line returns the first node with this key, so group
@@ -352,7 +349,7 @@ Public Class clsMain
 
 
             ' Each child node of the group uses exactly one Param entry.
-            For pp As Integer = 1 To CType(ParamXML.DocumentElement.ChildNodes(0).ChildNodes(pg).ChildNodes.Count(), Integer)
+            For pp As Integer = 1 To ParamXML.DocumentElement.ChildNodes(0).ChildNodes(pg).ChildNodes.Count
 
 
                 mynode.Nodes.Add(newleg & Param(count).name, nodetext(count))
@@ -366,7 +363,6 @@ Public Class clsMain
 
 
     Function nodetext(ByVal k As Integer) As String
-        Dim s As String
         Dim add As String
 
         add = ""
@@ -404,8 +400,7 @@ Public Class clsMain
         End Select
         ' The " = " separator is required, because the double-click editor and the path lookup
         ' both split on "=".
-        s = Param(k).name & " = " & Stringvalue & add
-        nodetext = s
+        nodetext = Param(k).name & " = " & Stringvalue & add
 
     End Function
 

@@ -114,8 +114,8 @@ Module modMeasure
             .PicPlot_ = New System.Windows.Forms.PictureBox
             .PicPlot_.Dock = DockStyle.Fill
             .PicPlot_.BorderStyle = Windows.Forms.BorderStyle.Fixed3D
-            clsMain.Frequency.Controls.Add((Plots(0)).PicPlot_)
-            .plotGraphics = (.PicPlot_).CreateGraphics()
+            clsMain.Frequency.Controls.Add(Plots(0).PicPlot_)
+            .plotGraphics = .PicPlot_.CreateGraphics()
             .XMax = 4
             .Xmin = 1
             .Curves = 1
@@ -133,8 +133,8 @@ Module modMeasure
             .PicPlot_ = New System.Windows.Forms.PictureBox
             .PicPlot_.Dock = DockStyle.Fill
             .PicPlot_.BorderStyle = Windows.Forms.BorderStyle.Fixed3D
-            clsMain.Mode.Controls.Add((Plots(1)).PicPlot_)
-            .plotGraphics = (.PicPlot_).CreateGraphics()
+            clsMain.Mode.Controls.Add(Plots(1).PicPlot_)
+            .plotGraphics = .PicPlot_.CreateGraphics()
             .XMax = 4
             .XMin = 1
             .Curves = 10

@@ -123,11 +123,9 @@ Public Class ucPolarMap
             .pbPlot.BackColor = Color.LightGray
         End With
         'Handled outside plot class
-        With LegendPicBox
         ' LegendPicBox is created after the plots, so it is the last control added.
         LegendPicBox = New PictureBox
         Controls.Add(LegendPicBox)
-        End With
 
     End Sub
 
@@ -250,7 +248,7 @@ Public Class ucPolarMap
             LinearGrad(1).X = LegendPicBox.Width - 40 - 20
             ' Pixels per dB. With height 300 and a lowest colour level of -36, this gives 300/48 =
             ' 6.25.
-            Dim plscale_ As Single = CSng(plots(2).height / (12 - ColorLevels(NumColorLevels - 1)))
+            Dim plscale_ As Single = plots(2).height / (12 - ColorLevels(NumColorLevels - 1))
             For Each LineLev_ In LineLevels
                 ' +6 dB sits at the 10 pixel top margin. At 6.25 px/dB, 0 dB falls at y = 47.5.
                 LinearGrad(0).Y = ((6 - LineLev_) * plscale_) + 10
