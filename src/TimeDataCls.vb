@@ -408,7 +408,6 @@ Public Class TimeDataCls
             PenThinDotGray.DashStyle = Drawing2D.DashStyle.Dot
             YLabelpt = (YMax_ - YMin_) / YTicks_
             For YTickCount = 1 To YTicks_
-                PlotY = (YMin_ + YTickCount * YLabelpt)
                 PlotY = ((YTickCount * YLabelpt) + YMin_) * YScale_ + YTrans_
                 ' Even ticks get a solid line and a label, and odd ticks get a dotted line. With
                 ' 12 ticks over -1 to 1, the labels fall every 1/3.

@@ -48,12 +48,11 @@ Module XMLData
         ' With no resolver, external DTDs and entities are not fetched while loading.
         ParamXML.XmlResolver = Nothing
         ParamXML.Load(XML_Path)
-        Dim i, j, k As Integer
+        Dim i, k As Integer
 
         With ParamXML.DocumentElement.ChildNodes(0)
-            k = 0 : j = 0
+            k = 0
             For i = 1 To .ChildNodes.Count - 1
-                j += 1
                 For p = 0 To .ChildNodes(i).ChildNodes.Count - 1
                     ReDim Preserve Param(k)
                     Param(k).leg = .ChildNodes(i).Name
