@@ -49,8 +49,8 @@ Public Class SourceCls
         End Get
         Set(ByVal value As Double)
             SphereRadius_ = value
-            ' Param(5) holds the sphere volume divided by LITERS_TO_M3, which is litres if the radius is
-            ' in metres. The default 0.288 gives about 100.1.
+            ' Param(5) holds the sphere volume divided by LITERS_TO_M3, which is litres if the
+            ' radius is in metres. The default 0.288 gives about 100.1.
             XMLData.Param(5).value = CSng(4.0 / 3.0 * Math.PI * value ^ 3 / LITERS_TO_M3)
         End Set
     End Property
